@@ -323,9 +323,8 @@ Public Class Form1
 
             Dim startInfo As New ProcessStartInfo()
             startInfo.FileName = "C:\WINDOWS\system32\cmd"
-            Dim drive As New IO.DriveInfo("O")
 
-            If drive.IsReady Then
+            If My.Computer.FileSystem.DirectoryExists("O:\") Then
                 ToolStripStatusLabel1.Text = "Drive Found"
                 MsgBox("This process has already run or please remove your USB Device.")
             Else
@@ -435,7 +434,7 @@ To show that you have read this message and understand how to behave when using 
 
         newText = My.Computer.FileSystem.ReadAllText("C:\ProgramData\Connect\EAPHostUserCredentials.xml") _
         .Replace("|UsernameInput|", UsernameInput.Text) _
-        .Replace("|PasswordInput|", PasswordInput.Text.Replace("|Domain|", Regional))
+        .Replace("|PasswordInput|", PasswordInput.Text).Replace("|Domain|", Regional)
 
         'Save modified input file to output
         My.Computer.FileSystem.WriteAllText("C:\ProgramData\Connect\HostUserCredentials.xml", newText, False)
@@ -646,7 +645,7 @@ To show that you have read this message and understand how to behave when using 
         userParts = My.User.Name.Split("\"c)
         Button1.Enabled = False
         If My.Computer.Network.IsAvailable = True Then
-            If My.Computer.Network.Ping("10.8.83.104") Then
+            If My.Computer.Network.Ping(My.Settings.PingAddress) Then
                 UsernameInput.Enabled = True
                 PasswordInput.Enabled = True
                 Me.Refresh()
@@ -693,7 +692,7 @@ To show that you have read this message and understand how to behave when using 
 
             ToolStripStatusLabel1.Text = "Checking Network..."
             If My.Computer.Network.IsAvailable = True Then
-                If My.Computer.Network.Ping("10.8.83.104") Then
+                If My.Computer.Network.Ping(My.Settings.PingAddress) Then
                     UsernameInput.Enabled = True
                     PasswordInput.Enabled = True
                     Refresh()
@@ -706,7 +705,7 @@ To show that you have read this message and understand how to behave when using 
                 ToolStripStatusLabel1.Text = "Re-trying Network..."
                 Threading.Thread.Sleep(10000)
                 If My.Computer.Network.IsAvailable = True Then
-                    If My.Computer.Network.Ping("10.8.83.104") Then
+                    If My.Computer.Network.Ping(My.Settings.PingAddress) Then
                         UsernameInput.Enabled = True
                         PasswordInput.Enabled = True
                         Refresh()
@@ -719,7 +718,7 @@ To show that you have read this message and understand how to behave when using 
                     ToolStripStatusLabel1.Text = "Last Retry..."
                     Threading.Thread.Sleep(10000)
                     If My.Computer.Network.IsAvailable = True Then
-                        If My.Computer.Network.Ping("10.8.83.104") Then
+                        If My.Computer.Network.Ping(My.Settings.PingAddress) Then
                             UsernameInput.Enabled = True
                             PasswordInput.Enabled = True
                             Refresh()

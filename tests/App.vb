@@ -1,0 +1,76 @@
+Imports System.Threading
+
+' Runs BYOX Connect as its start does, in a fresh start folder and on a thread of its own, and answers its
+' message boxes for the test.
+Friend Class App
+
+    Public ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "byox-" & Guid.NewGuid().ToString("N"))
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly program As Thread
+    Private ReadOnly answered As New HashSet(Of Form)
+
+    Public Sub New(ParamArray files As String())
+        For i = 0 To files.Length - 1 Step 2
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.Combine(Folder, files(i))))
+            IO.File.WriteAllText(IO.Path.Combine(Folder, files(i)), files(i + 1))
+        Next
+        IO.Directory.CreateDirectory(Folder)
+        Environment.CurrentDirectory = Folder
+        Dim started As New ManualResetEventSlim()
+        program = New Thread(Sub()
+                                 AddHandler Application.Idle, Sub() started.Set()
+                                 Call New Global.BYOX_Connect.My.MyApplication().Run({})
+                             End Sub)
+        program.SetApartmentState(ApartmentState.STA)
+        program.Start()
+        started.Wait()
+    End Sub
+
+    Public ReadOnly Property Main As Form1
+        Get
+            Return Application.OpenForms.OfType(Of Form1)().FirstOrDefault()
+        End Get
+    End Property
+
+    Public ReadOnly Property Closed As Boolean
+        Get
+            Return Not program.IsAlive
+        End Get
+    End Property
+
+    Public Function Log() As String
+        Dim path = IO.Path.Combine(Folder, "windows.log")
+        Return If(IO.File.Exists(path), IO.File.ReadAllText(path), "")
+    End Function
+
+    ' Reads a value on the form's own thread.
+    Public Function Read(Of T)(form As Form, value As Func(Of T)) As T
+        Return CType(form.Invoke(value), T)
+    End Function
+
+    ' Clicks the button and answers each message box it shows with the next answer, until its handler returns.
+    Public Sub Click(button As Button, ParamArray answers As DialogResult())
+        Dim done As New ManualResetEventSlim()
+        Dim queue As New Queue(Of DialogResult)(answers)
+        button.BeginInvoke(Sub()
+                               button.PerformClick()
+                               done.Set()
+                           End Sub)
+        While Not done.Wait(100)
+            For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso Not answered.Contains(f)).ToList()
+                answered.Add(box)
+                Messages.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                Dim answer = If(queue.Count > 0, queue.Dequeue(), DialogResult.OK)
+                box.BeginInvoke(Sub() box.DialogResult = answer)
+            Next
+        End While
+    End Sub
+
+    Public Shared Sub WaitFor(condition As Func(Of Boolean))
+        Dim timeout = DateTime.Now.AddSeconds(60)
+        While Not condition()
+            If DateTime.Now > timeout Then Throw New TimeoutException()
+            Thread.Sleep(100)
+        End While
+    End Sub
+End Class
