@@ -1,21 +1,24 @@
 Imports System.Threading
 
-' Runs BYOX Connect as its start does, in a fresh start folder and on a thread of its own, and answers its
-' message boxes for the test.
+' Runs BYOX Connect as its start does, in a fresh start folder and on a thread of its own, with its ping
+' setting pointed at this machine, and answers its message boxes for the test.
 Friend Class App
+    Implements IDisposable
 
     Public ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "byox-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly program As Thread
     Private ReadOnly answered As New HashSet(Of Form)
 
+    ' files: pairs of a path in the start folder and its text.
     Public Sub New(ParamArray files As String())
+        IO.Directory.CreateDirectory(Folder)
         For i = 0 To files.Length - 1 Step 2
             IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.Combine(Folder, files(i))))
             IO.File.WriteAllText(IO.Path.Combine(Folder, files(i)), files(i + 1))
         Next
-        IO.Directory.CreateDirectory(Folder)
         Environment.CurrentDirectory = Folder
+        Global.BYOX_Connect.My.MySettings.Default("PingAddress") = "127.0.0.1"
         Dim started As New ManualResetEventSlim()
         program = New Thread(Sub()
                                  AddHandler Application.Idle, Sub() started.Set()
@@ -26,9 +29,13 @@ Friend Class App
         started.Wait()
     End Sub
 
+    Public Function Window(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().FirstOrDefault()
+    End Function
+
     Public ReadOnly Property Main As Form1
         Get
-            Return Application.OpenForms.OfType(Of Form1)().FirstOrDefault()
+            Return Window(Of Form1)()
         End Get
     End Property
 
@@ -38,17 +45,22 @@ Friend Class App
         End Get
     End Property
 
-    Public Function Log() As String
-        Dim path = IO.Path.Combine(Folder, "windows.log")
+    Public Function Text(path As String) As String
+        path = IO.Path.Combine(Folder, path)
         Return If(IO.File.Exists(path), IO.File.ReadAllText(path), "")
     End Function
 
-    ' Reads a value on the form's own thread.
-    Public Function Read(Of T)(form As Form, value As Func(Of T)) As T
-        Return CType(form.Invoke(value), T)
+    Public Function Log() As String
+        Return Text("windows.log")
     End Function
 
-    ' Clicks the button and answers each message box it shows with the next answer, until its handler returns.
+    ' Runs the code on the main window's own thread and hands back its value.
+    Public Function Read(Of T)(value As Func(Of T)) As T
+        Return CType(Main.Invoke(value), T)
+    End Function
+
+    ' Clicks the button and answers each message box it shows with the next answer (OK when none are left)
+    ' until its handler returns.
     Public Sub Click(button As Button, ParamArray answers As DialogResult())
         Dim done As New ManualResetEventSlim()
         Dim queue As New Queue(Of DialogResult)(answers)
@@ -72,5 +84,12 @@ Friend Class App
             If DateTime.Now > timeout Then Throw New TimeoutException()
             Thread.Sleep(100)
         End While
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Closed Then
+            Main.BeginInvoke(Sub() Main.Close())
+            program.Join()
+        End If
     End Sub
 End Class
