@@ -14,8 +14,13 @@ Public Class Form3
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
         ' The mailto URI hands the message to the default mail client. Spaces in the subject must
-        ' stay encoded as %20.
-        System.Diagnostics.Process.Start("mailto:itsupport@school.example?subject=BYOx%20App%20Support")
+        ' stay encoded as %20. Mono hands no URI on by itself: there xdg-open finds the mail client.
+        Dim mailto = "mailto:itsupport@school.example?subject=BYOx%20App%20Support"
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", mailto)
+        Else
+            System.Diagnostics.Process.Start(mailto)
+        End If
     End Sub
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' A single ProcessStartInfo is reused for every step; only Arguments changes. cmd /c makes

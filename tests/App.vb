@@ -68,7 +68,9 @@ Friend Class App
                                button.PerformClick()
                                done.Set()
                            End Sub)
+        Dim timeout = DateTime.Now.AddSeconds(120)
         While Not done.Wait(100)
+            If DateTime.Now > timeout Then Throw New TimeoutException()
             For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso Not answered.Contains(f)).ToList()
                 answered.Add(box)
                 Messages.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
@@ -86,10 +88,11 @@ Friend Class App
         End While
     End Sub
 
+    ' Closes what the test left open, the help window too.
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Closed Then
-            Main.BeginInvoke(Sub() Main.Close())
-            program.Join()
-        End If
+        For Each form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
+            form.BeginInvoke(Sub() form.Close())
+        Next
+        program.Join(10000)
     End Sub
 End Class
