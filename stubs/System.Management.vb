@@ -96,8 +96,8 @@ Namespace Global.System.Management
             If IO.File.Exists(file) Then
                 For Each line In IO.File.ReadAllLines(file).Where(Function(text) text <> "")
                     Dim item As New ManagementObject(file)
-                    For Each pair In line.Split(ControlChars.Tab)
-                        item.values(pair.Substring(0, pair.IndexOf("="c))) = pair.Substring(pair.IndexOf("="c) + 1)
+                    For Each pair In line.Split(ControlChars.Tab).Select(Function(text) text.Split({"="c}, 2))
+                        item.values(pair(0)) = pair(1)
                     Next
                     items.Add(item)
                 Next
