@@ -3,12 +3,13 @@ Public Class Form3
     Dim Username = objWSHShell.expandEnvironmentStrings("%USERNAME%")
     ''' <summary>
     ''' Form1 is its default instance. Closing this form restores it from the minimized state set in
-    ''' Form3_Load and clears its status text.
+    ''' Form3_Load, clears its status text and enables Authenticate again.
     ''' </summary>
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Me.Close()
         Form1.WindowState = FormWindowState.Normal
         Form1.ToolStripStatusLabel1.Text = ""
+        Form1.Button1.Enabled = True
 
     End Sub
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click

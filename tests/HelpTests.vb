@@ -13,6 +13,7 @@ Public Class HelpTests
             Assert.Null(app.Window(Of Form3)())
             App.WaitFor(Function() app.Read(Function() app.Main.WindowState) = FormWindowState.Normal)
             Assert.Equal("", app.Read(Function() app.Main.ToolStripStatusLabel1.Text))
+            Assert.True(app.Read(Function() app.Main.Button1.Enabled))
         End Using
     End Sub
 
