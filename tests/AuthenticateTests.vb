@@ -11,12 +11,11 @@ Public Class AuthenticateTests
         "cp 'C:\ProgramData\Connect\HostUserCredentials.xml' credentials.xml"
 
     Private Shared Function Logon(app As App, username As String, password As String) As Button
-        app.Read(Function()
-                     app.Main.UsernameInput.Text = username
-                     app.Main.PasswordInput.Text = password
-                     Return app.Main.Button1
-                 End Function)
-        Return app.Main.Button1
+        Return app.Read(Function()
+                            app.Main.UsernameInput.Text = username
+                            app.Main.PasswordInput.Text = password
+                            Return app.Main.Button1
+                        End Function)
     End Function
 
     <Fact>
