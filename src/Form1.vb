@@ -245,7 +245,7 @@ Public Class Form1
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
             Refresh()
-            startInfo.Arguments = "/c netsh wlan delete profile iDET 2"
+            startInfo.Arguments = "/c netsh wlan delete profile ""iDET 2"""
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
             Refresh()
@@ -269,7 +269,7 @@ Public Class Form1
         End If
         ToolStripStatusLabel1.Text = ""
         If Not My.Computer.FileSystem.FileExists(My.Computer.FileSystem.SpecialDirectories.Desktop & "\BYOX_Connect.exe") Then
-            start2Info.Arguments = "/C Copy " & Application.ExecutablePath & " " & My.Computer.FileSystem.SpecialDirectories.Desktop & "\BYOX_Connect.exe"
+            start2Info.Arguments = "/C Copy " & CmdQuote(Application.ExecutablePath) & " " & CmdQuote(My.Computer.FileSystem.SpecialDirectories.Desktop & "\BYOX_Connect.exe")
             start2Info.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(start2Info).WaitForExit()
         Else
@@ -283,7 +283,7 @@ Public Class Form1
                     My.Computer.FileSystem.DeleteFile(My.Computer.FileSystem.SpecialDirectories.Desktop & "\BYOX_Connect.exe")
                     System.Threading.Thread.Sleep(250)
                     Refresh()
-                    start2Info.Arguments = "/C Copy " & Application.ExecutablePath & " " & My.Computer.FileSystem.SpecialDirectories.Desktop & "\BYOX_Connect.exe"
+                    start2Info.Arguments = "/C Copy " & CmdQuote(Application.ExecutablePath) & " " & CmdQuote(My.Computer.FileSystem.SpecialDirectories.Desktop & "\BYOX_Connect.exe")
                     start2Info.WindowStyle = ProcessWindowStyle.Hidden
                     Process.Start(start2Info).WaitForExit()
                 End If
@@ -627,6 +627,9 @@ To show that you have read this message and understand how to behave when using 
             PasswordInput.Text = Nothing
             Me.Close()
         Else
+            If My.Computer.FileSystem.FileExists("C:\ProgramData\Connect\HostUserCredentials.xml") Then
+                My.Computer.FileSystem.DeleteFile("C:\ProgramData\Connect\HostUserCredentials.xml")
+            End If
 
             UsernameInput.Enabled = True
             PasswordInput.Enabled = True
@@ -667,7 +670,7 @@ To show that you have read this message and understand how to behave when using 
             Process.Start(startInfo).WaitForExit()
             Threading.Thread.Sleep(1500)
             Refresh()
-            startInfo.Arguments = "/c netsh wlan delete profile iDET 2"
+            startInfo.Arguments = "/c netsh wlan delete profile ""iDET 2"""
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
             Threading.Thread.Sleep(1500)
@@ -676,7 +679,7 @@ To show that you have read this message and understand how to behave when using 
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
             Threading.Thread.Sleep(1500)
-            startInfo.Arguments = "/c netsh wlan delete profile EQGUESS"
+            startInfo.Arguments = "/c netsh wlan delete profile EQGUEST"
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
             Threading.Thread.Sleep(1500)
@@ -928,7 +931,7 @@ To show that you have read this message and understand how to behave when using 
 
                             If objNIC.IPEnabled Then
                                 ipadd = objNIC.IPAddress(strIPAddress)
-                                mcaddress = objNIC.MACAddress(1)
+                                mcaddress = objNIC.MACAddress
 
                                 cmdIns.CommandText = "INSERT INTO tblBYOX (Device_Name, Brand, Model, Serial, CPU, RAM, IP_Address, Username, Year_Level, AntiVirus, Operating_System, OSBit, Run_Date, Time, Year, MAC, Version) VALUES (@Device_Name, @Brand, @Model, @Serial, @CPU, @RAM, @IP_Address, @Username, @Year_Level, @AntiVirus, @Operating_System, @OSBit, @Run_Date, @Time, @Year, @MAC, @Version)"
                                 cmdIns.Parameters.Clear()
@@ -945,7 +948,7 @@ To show that you have read this message and understand how to behave when using 
                                 cmdIns.Parameters.AddWithValue("@Operating_System", CStr(Computer_OS))
                                 cmdIns.Parameters.AddWithValue("@OSBit", CStr(distrib))
                                 cmdIns.Parameters.AddWithValue("@Run_Date", Now.ToString("yyyy-MM-dd"))
-                                cmdIns.Parameters.AddWithValue("@Time", Now.ToString("hh:mm"))
+                                cmdIns.Parameters.AddWithValue("@Time", Now.ToString("HH:mm"))
                                 cmdIns.Parameters.AddWithValue("@Year", Test)
                                 cmdIns.Parameters.AddWithValue("@MAC", CStr(mcaddress))
                                 cmdIns.Parameters.AddWithValue("@Version", versionNumber)
@@ -968,6 +971,8 @@ To show that you have read this message and understand how to behave when using 
 
 
             Call SendEmail("it.support@site.example", "BYOX_Connect Error: SQL", "Username: " & UsernameInput.Text & "<br/> Version:  " & VersionLabel.Text & "<br />SQL Insert Error. <br />" & ex.Message)
+        Finally
+            conn.Close()
         End Try
 
         If My.Computer.FileSystem.FileExists("C:\ProgramData\Connect\Av.txt") Then
@@ -987,7 +992,7 @@ To show that you have read this message and understand how to behave when using 
 
             ' Call the printer installation
             AddPrinterConnection(printerName)
-            SetDefaultPrinter(printerNameAlias)
+            SetDefaultPrinter(printerName)
 
         Catch ex As Exception
             ' Handle any other exceptions
@@ -1044,6 +1049,7 @@ To show that you have read this message and understand how to behave when using 
             Dim wrdApp
             wrdApp = CreateObject("Word.Application")
             bInstalled = True
+            wrdApp.Quit()
         Catch
             bInstalled = False
             Call OfficeInstaller()
@@ -1067,6 +1073,7 @@ To show that you have read this message and understand how to behave when using 
         Else
             Me.WindowState = FormWindowState.Normal
         End If
+        objWord.Quit()
     End Sub
 
     Private Sub PaperCut()
@@ -1483,7 +1490,8 @@ To show that you have read this message and understand how to behave when using 
             ' Execute the uninstall command in hidden mode
             Dim startInfo As New ProcessStartInfo()
             startInfo.FileName = "cmd.exe"
-            startInfo.Arguments = "/C " & uninstallString & " /quiet" ' Add the silent command here
+            ' An installer product's /I switch (install or repair) becomes /X (remove)
+            startInfo.Arguments = "/C " & Replace(uninstallString, "/I{", "/X{", Compare:=CompareMethod.Text) & " /quiet" ' Add the silent command here
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
         Catch ex As Exception
@@ -1493,23 +1501,24 @@ To show that you have read this message and understand how to behave when using 
 
     Private Function GetUninstallStringFromRegistry(softwareName As String) As String
         Dim uninstallString As String = Nothing
-        Dim uninstallRegistryPath As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall"
-        Using softwareKey As RegistryKey = Registry.LocalMachine.OpenSubKey(uninstallRegistryPath)
-            If softwareKey IsNot Nothing Then
-                For Each subKeyName As String In softwareKey.GetSubKeyNames()
-                    Using subKey As RegistryKey = softwareKey.OpenSubKey(subKeyName)
-                        Dim displayName As Object = subKey.GetValue("DisplayName")
-                        If displayName IsNot Nothing AndAlso TypeOf displayName Is String AndAlso String.Equals(CType(displayName, String), softwareName, StringComparison.OrdinalIgnoreCase) Then
-                            Dim uninstallValue As Object = subKey.GetValue("UninstallString")
-                            If uninstallValue IsNot Nothing AndAlso TypeOf uninstallValue Is String Then
-                                uninstallString = CType(uninstallValue, String)
-                                Exit For
+        For Each uninstallRegistryPath As String In {"SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall", "SOFTWARE\WOW6432Node\Microsoft\Windows\CurrentVersion\Uninstall"}
+            Using softwareKey As RegistryKey = Registry.LocalMachine.OpenSubKey(uninstallRegistryPath)
+                If softwareKey IsNot Nothing Then
+                    For Each subKeyName As String In softwareKey.GetSubKeyNames()
+                        Using subKey As RegistryKey = softwareKey.OpenSubKey(subKeyName)
+                            Dim displayName As Object = subKey.GetValue("DisplayName")
+                            If displayName IsNot Nothing AndAlso TypeOf displayName Is String AndAlso String.Equals(CType(displayName, String), softwareName, StringComparison.OrdinalIgnoreCase) Then
+                                Dim uninstallValue As Object = subKey.GetValue("UninstallString")
+                                If uninstallValue IsNot Nothing AndAlso TypeOf uninstallValue Is String Then
+                                    uninstallString = CType(uninstallValue, String)
+                                    Exit For
+                                End If
                             End If
-                        End If
-                    End Using
-                Next
-            End If
-        End Using
+                        End Using
+                    Next
+                End If
+            End Using
+        Next
         Return uninstallString
     End Function
 

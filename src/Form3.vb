@@ -51,7 +51,7 @@ Public Class Form3
         PI.WindowStyle = ProcessWindowStyle.Hidden
         Process.Start(PI).WaitForExit()
         Me.Refresh()
-        PI.Arguments = "/c netsh wlan delete profile iDET 2"
+        PI.Arguments = "/c netsh wlan delete profile ""iDET 2"""
         PI.WindowStyle = ProcessWindowStyle.Hidden
         Process.Start(PI).WaitForExit()
         Me.Refresh()
@@ -68,9 +68,9 @@ Public Class Form3
         Me.Refresh()
 
 
-        ' FileExists only skips files that are absent. DeleteFile still throws on a locked or
-        ' protected file, and the exception ends the handler, so later files and shortcuts stay in
-        ' place.
+        ' FileExists only skips files that are absent. A locked or protected file that DeleteFile
+        ' cannot remove stays, and the later files and shortcuts are still removed.
+        On Error Resume Next
         If (My.Computer.FileSystem.FileExists("C:\Users\" + Username1(1) + "\AppData\Local\Connect\" + "BYOX_Connect.exe")) Then
             My.Computer.FileSystem.DeleteFile("C:\Users\" + Username1(1) + "\AppData\Local\Connect\" + "BYOX_Connect.exe")
         End If

@@ -1,6 +1,6 @@
 ' Stand-in for the Windows shell's COM classes, which this machine lacks: Shell.Application (Shell32), whose
 ' folders' names RenameNetwork sets, and InternetExplorer.Application (SHDocVw), which OfficeInstaller makes
-' and uses nothing of.
+' and quits unused; there is no browser to close.
 Namespace Global.Shell32
 
     <Runtime.InteropServices.ProgId("Shell.Application")>
@@ -45,5 +45,7 @@ Namespace Global.SHDocVw
 
     <Runtime.InteropServices.ProgId("InternetExplorer.Application")>
     Public Class InternetExplorer
+        Public Sub Quit()
+        End Sub
     End Class
 End Namespace

@@ -69,6 +69,16 @@ Public Class AuthenticateTests
     End Sub
 
     <Fact>
+    Public Sub FailedNetworkCheckLeavesNoCredentials()
+        Using app As New App(Antivirus, "displayName=Windows Defender" & vbTab & "productState=397312")
+            Global.BYOX_Connect.My.MySettings.Default("PingAddress") = "240.0.0.1" ' reserved, never answers
+            app.Click(Logon(app, "alice", "Secret1"), DialogResult.Yes)
+            App.WaitFor(Function() app.Closed)
+            Assert.False(IO.File.Exists(IO.Path.Combine(app.Folder, Credentials)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StaffGetTheStaffDrives()
         IO.Directory.CreateDirectory("/files2.site.example/Data/Staff/_ICT_Dbs")
         Try

@@ -17,17 +17,38 @@ Public Class HelpTests
         End Using
     End Sub
 
+    ' Acts out netsh: it deletes a profile when the profile's name is the one argument after "profile".
+    Private Const Netsh = "[ ""$2 $3 $4 $5"" = ""netsh wlan delete profile"" ] && [ $# = 6 ] && echo ""$6"" >> profiles"
+
     <Fact>
     Public Sub RemoveDeletesTheAppsFiles()
         Dim user = Environment.UserName
         Dim files = {"C:\Users\" & user & "\AppData\Local\Connect\BYOX_Connect.exe", "C:\Users\" & user & "\AppData\Local\Connect\iDET.xml",
                      "C:\Users\" & user & "\Desktop\OneSchool.exe"}
-        Using app As New App(files(0), "", files(1), "", files(2), "")
+        Using app As New App(files(0), "", files(1), "", files(2), "", "cmd.sh", Netsh)
             app.Click(app.Main.Button3)
             app.Click(app.Window(Of Form3)().Button1)
             Assert.All(files, Sub(file) Assert.False(IO.File.Exists(IO.Path.Combine(app.Folder, file))))
-            Assert.Contains("cmd /c cmdkey /delete:proxy1.school.example" & vbLf & "cmd /c cmdkey /delete:proxy2.school.example" & vbLf &
-                            "cmd /c netsh wlan delete profile TALSAREL-X", app.Log())
+            Assert.Contains("cmd /c cmdkey /delete:proxy1.school.example" & vbLf & "cmd /c cmdkey /delete:proxy2.school.example" & vbLf, app.Log())
+            Assert.EndsWith("TALSAREL-X" & vbLf & "iDET" & vbLf & "iDET 2" & vbLf & "DOE-BYO" & vbLf & "VELSAFEN" & vbLf, app.Text("profiles"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemoveGoesOnPastAFileItCannotDelete()
+        Dim user = Environment.UserName
+        Dim locked = "C:\Users\" & user & "\AppData\Local\Connect\BYOX_Connect.exe", shortcut = "C:\Users\" & user & "\Desktop\OneSchool.exe"
+        Using app As New App(locked, "", shortcut, "")
+            Dim attribute = Sub(change As String) Process.Start("chattr", change & " """ & IO.Path.Combine(app.Folder, locked) & """").WaitForExit()
+            attribute("+i")
+            Try
+                app.Click(app.Main.Button3)
+                app.Click(app.Window(Of Form3)().Button1)
+                Assert.True(IO.File.Exists(IO.Path.Combine(app.Folder, locked)))
+                Assert.False(IO.File.Exists(IO.Path.Combine(app.Folder, shortcut)))
+            Finally
+                attribute("-i")
+            End Try
         End Using
     End Sub
 
