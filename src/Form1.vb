@@ -1161,7 +1161,7 @@ To show that you have read this message and understand how to behave when using 
 
         If Not My.Computer.FileSystem.FileExists(My.Computer.FileSystem.SpecialDirectories.Desktop & "\ReadCloud.lnk") Then
 
-            startInfo.Arguments = "\\apps2.site.example\Apps\Install\files\Scripts\Links\ " & My.Computer.FileSystem.SpecialDirectories.Desktop & "\ /Y"
+            startInfo.Arguments = "\\apps2.site.example\Apps\Install\files\Scripts\Links\ " & CmdQuote(My.Computer.FileSystem.SpecialDirectories.Desktop) & " /Y"
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
 
@@ -1170,7 +1170,7 @@ To show that you have read this message and understand how to behave when using 
         If Not My.Computer.FileSystem.FileExists(My.Computer.FileSystem.SpecialDirectories.Desktop & "\Compass.lnk") Then
 
 
-            startInfo.Arguments = "\\apps2.site.example\Apps\Install\files\Scripts\Links\ " & My.Computer.FileSystem.SpecialDirectories.Desktop & "\ /Y"
+            startInfo.Arguments = "\\apps2.site.example\Apps\Install\files\Scripts\Links\ " & CmdQuote(My.Computer.FileSystem.SpecialDirectories.Desktop) & " /Y"
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
 
@@ -1180,7 +1180,7 @@ To show that you have read this message and understand how to behave when using 
         If Not My.Computer.FileSystem.FileExists(My.Computer.FileSystem.SpecialDirectories.Desktop & "\Turnitin.lnk") Then
 
 
-            startInfo.Arguments = "\\apps2.site.example\Apps\Install\files\Scripts\Links\ " & My.Computer.FileSystem.SpecialDirectories.Desktop & "\ /Y"
+            startInfo.Arguments = "\\apps2.site.example\Apps\Install\files\Scripts\Links\ " & CmdQuote(My.Computer.FileSystem.SpecialDirectories.Desktop) & " /Y"
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
 
