@@ -985,9 +985,6 @@ To show that you have read this message and understand how to behave when using 
         ' MUST be in the form "\\computername\printershare"
         Dim printerName As String = "\\print.site.example\P2150FollowU" ' Change to your network share
 
-
-        Dim printerNameAlias As String = "P2150FollowU" ' Change to your preferred alias
-
         Try
 
             ' Call the printer installation
