@@ -827,41 +827,27 @@ To show that you have read this message and understand how to behave when using 
 
     Private Sub LogExport()
         Dim objWscriptNetwork
-        Dim objWSC
-        Dim objIPConfig
-        Dim strIP As String
         Dim objNIC As Object
-        Dim strIPAddress
         Dim objWMIService As Object
-        Dim colItems1 As Object
-        Dim colItems2 As Object
         Dim strComputer As String = "."
 
         objWscriptNetwork = CreateObject("Wscript.Network")
-        Dim scriptName As Object = objWscriptNetwork.ComputerName
-        Dim oWMIHost As String = "winmgmts:{impersonationLevel=impersonate}!//" & strComputer & ""
-        Dim wbemServicesSystem = GetObject("winmgmts:{impersonationLevel=impersonate}!\\.\root\cimv2").InstancesOf("Win32_ComputerSystem")
+        Dim oWMIHost As String = "winmgmts:{impersonationLevel=impersonate}!//" & strComputer
+        Dim computerSystems = GetObject("winmgmts:{impersonationLevel=impersonate}!\\.\root\cimv2").InstancesOf("Win32_ComputerSystem")
         objWMIService = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
 
-        Dim wbemServicesBios = GetObject(oWMIHost).InstancesOf("Win32_BIOS")
-        Dim UsernameTest As String = UsernameInput.Text.ToString
-        objWMIService.ExecQuery("Select * from Win32_LogicalMemoryConfiguration", , 48)
-        Dim objItems = GetObject("winmgmts:").InstancesOf("Win32_PhysicalMemory")
-        Dim objItems2 = GetObject("winmgmts:").InstancesOf("Win32_NetworkAdapterConfiguration")
-        Dim objWMIService2
-        colItems1 = GetObject("winmgmts:\\" & strComputer & "\root\CIMV2")
-        objWMIService2 = colItems1
-        Dim colItems As Object
+        Dim biosItems = GetObject(oWMIHost).InstancesOf("Win32_BIOS")
+        Dim logUsername As String = UsernameInput.Text
+        Dim memoryItems = GetObject("winmgmts:").InstancesOf("Win32_PhysicalMemory")
+        Dim networkAdapters = GetObject("winmgmts:").InstancesOf("Win32_NetworkAdapterConfiguration")
         Dim objItem As Object
-        colItems = colItems1.ExecQuery("SELECT * FROM Win32_ComputerSystem")
-        Dim colItems3 As Object
-        Dim objItem3 As Object
+        Dim processors As Object
+        Dim processor As Object
 
-        colItems3 = colItems1.ExecQuery("Select * from Win32_Processor")
+        processors = objWMIService.ExecQuery("Select * from Win32_Processor")
 
-        Dim objItem2 As Object
-        Dim n As Integer = 1
-        Dim Now As Date = DateAndTime.Now()
+        Dim bios As Object
+        Dim runDate As Date = DateAndTime.Now()
         Dim Computer_OS = My.Computer.Info.OSFullName
         Dim Computer = objWscriptNetwork.Computername
 
@@ -875,81 +861,79 @@ To show that you have read this message and understand how to behave when using 
         Dim conn As System.Data.SqlClient.SqlConnection
         conn = New SqlClient.SqlConnection("server=apps2.site.example\SQLAPPS;uid=pub;pwd=<password>;database=LogData")
 
-        Dim myQuery As String
-        Dim Test = DateTime.Now.ToString("yyyy")
+        Dim runYear = DateTime.Now.ToString("yyyy")
 
         Dim cmdIns As New System.Data.SqlClient.SqlCommand
 
-        Dim Regional As String = "Not Found"
-        Dim distrib = "32"
+        Dim yearLevel As String = "Not Found"
+        Dim osBit = "32"
 
         If Environment.Is64BitOperatingSystem Then
-            distrib = "64"
+            osBit = "64"
         End If
 
 
-        For Each objItem In objItems
+        For Each objItem In memoryItems
             capacityMB = objItem.capacity / 1024 / 1024
             ram += capacityMB
-            n += 1
         Next
 
 
-        If UsernameTest = "" Then
-            UsernameTest = "Missing"
+        If logUsername = "" Then
+            logUsername = "Missing"
         End If
 
         If objFSO.FolderExists("\\files2.site.example\Data\Staff\__School Templates") Then
-            Regional = "Staff"
+            yearLevel = "Staff"
         ElseIf objFSO.FolderExists("\\files2.site.example\Data\Student\Year 7\BYOx") Then
-            Regional = "Year 7"
+            yearLevel = "Year 7"
         ElseIf objFSO.FolderExists("\\files2.site.example\Data\Student\Year 8\BYOx") Then
-            Regional = "Year 8"
+            yearLevel = "Year 8"
 
 
         ElseIf objFSO.FolderExists("\\files2.site.example\Data\Student\Year 9\BYOx") Then
-            Regional = "Year 9"
+            yearLevel = "Year 9"
         ElseIf objFSO.FolderExists("\\files2.site.example\Data\Student\Year 10\BYOx") Then
-            Regional = "Year 10"
+            yearLevel = "Year 10"
         ElseIf objFSO.FolderExists("\\files2.site.example\Data\Student\Year 11\BYOx") Then
-            Regional = "Year 11"
+            yearLevel = "Year 11"
 
         ElseIf objFSO.FolderExists("\\files2.site.example\Data\Student\Year 12\BYOx") Then
-            Regional = "Year 12"
+            yearLevel = "Year 12"
         End If
 
         Try
 
-            For Each objItem2 In wbemServicesBios
+            For Each bios In biosItems
 
-                For Each objItem In wbemServicesSystem
+                For Each objItem In computerSystems
 
-                    For Each objNIC In objItems2
+                    For Each objNIC In networkAdapters
 
-                        For Each objItem3 In colItems3
+                        For Each processor In processors
 
 
                             If objNIC.IPEnabled Then
-                                ipadd = objNIC.IPAddress(strIPAddress)
+                                ipadd = objNIC.IPAddress(0)
                                 mcaddress = objNIC.MACAddress
 
                                 cmdIns.CommandText = "INSERT INTO tblBYOX (Device_Name, Brand, Model, Serial, CPU, RAM, IP_Address, Username, Year_Level, AntiVirus, Operating_System, OSBit, Run_Date, Time, Year, MAC, Version) VALUES (@Device_Name, @Brand, @Model, @Serial, @CPU, @RAM, @IP_Address, @Username, @Year_Level, @AntiVirus, @Operating_System, @OSBit, @Run_Date, @Time, @Year, @MAC, @Version)"
                                 cmdIns.Parameters.Clear()
-                                cmdIns.Parameters.AddWithValue("@Device_Name", CStr(scriptName))
+                                cmdIns.Parameters.AddWithValue("@Device_Name", CStr(Computer))
                                 cmdIns.Parameters.AddWithValue("@Brand", CStr(objItem.Manufacturer))
                                 cmdIns.Parameters.AddWithValue("@Model", CStr(objItem.Model))
-                                cmdIns.Parameters.AddWithValue("@Serial", CStr(objItem2.SerialNumber))
-                                cmdIns.Parameters.AddWithValue("@CPU", CStr(objItem3.Name))
+                                cmdIns.Parameters.AddWithValue("@Serial", CStr(bios.SerialNumber))
+                                cmdIns.Parameters.AddWithValue("@CPU", CStr(processor.Name))
                                 cmdIns.Parameters.AddWithValue("@RAM", CStr(ram))
                                 cmdIns.Parameters.AddWithValue("@IP_Address", CStr(ipadd))
-                                cmdIns.Parameters.AddWithValue("@Username", UsernameTest)
-                                cmdIns.Parameters.AddWithValue("@Year_Level", Regional)
+                                cmdIns.Parameters.AddWithValue("@Username", logUsername)
+                                cmdIns.Parameters.AddWithValue("@Year_Level", yearLevel)
                                 cmdIns.Parameters.AddWithValue("@AntiVirus", CStr(Answer))
                                 cmdIns.Parameters.AddWithValue("@Operating_System", CStr(Computer_OS))
-                                cmdIns.Parameters.AddWithValue("@OSBit", CStr(distrib))
-                                cmdIns.Parameters.AddWithValue("@Run_Date", Now.ToString("yyyy-MM-dd"))
-                                cmdIns.Parameters.AddWithValue("@Time", Now.ToString("HH:mm"))
-                                cmdIns.Parameters.AddWithValue("@Year", Test)
+                                cmdIns.Parameters.AddWithValue("@OSBit", CStr(osBit))
+                                cmdIns.Parameters.AddWithValue("@Run_Date", runDate.ToString("yyyy-MM-dd"))
+                                cmdIns.Parameters.AddWithValue("@Time", runDate.ToString("HH:mm"))
+                                cmdIns.Parameters.AddWithValue("@Year", runYear)
                                 cmdIns.Parameters.AddWithValue("@MAC", CStr(mcaddress))
                                 cmdIns.Parameters.AddWithValue("@Version", versionNumber)
 

@@ -201,7 +201,7 @@ Public Class SWbemServices
         Return ExecQuery("SELECT * FROM " & className)
     End Function
 
-    Public Function ExecQuery(query As String, Optional queryLanguage As String = "WQL", Optional flags As Integer = 16) As Management.ManagementObjectCollection
+    Public Function ExecQuery(query As String) As Management.ManagementObjectCollection
         Return New Management.ManagementObjectSearcher(path, query).Get()
     End Function
 End Class
