@@ -10,7 +10,7 @@ Imports IWshRuntimeLibrary
 Public Class Form1
 
 
-    Private retryCount As Integer = "0"
+    Private retryCount As Integer = 0
 
     Private objOS As ManagementObjectSearcher
 
@@ -73,13 +73,10 @@ Public Class Form1
 
         End If
 
-        Dim File2 As New ProcessStartInfo()
-        File2.FileName = "C:\WINDOWS\system32\cmd.exe"
-
-        For Each foundFile As System.IO.DriveInfo In My.Computer.FileSystem.Drives
-            If foundFile.DriveType = IO.DriveType.Removable Then
-                If (My.Computer.FileSystem.FileExists(foundFile.Name & "files\Install-Office365-ProPlus.bat")) Then
-                    FileLocation = foundFile.Name
+        For Each foundDrive As System.IO.DriveInfo In My.Computer.FileSystem.Drives
+            If foundDrive.DriveType = IO.DriveType.Removable Then
+                If (My.Computer.FileSystem.FileExists(foundDrive.Name & "files\Install-Office365-ProPlus.bat")) Then
+                    FileLocation = foundDrive.Name
                 End If
 
             End If
@@ -317,8 +314,6 @@ Public Class Form1
         If UsernameInput.Text.Contains("@") Then
             UsernameInput.Text = UsernameInput.Text.Substring(0, UsernameInput.Text.IndexOf("@"))
         End If
-        Dim userParts As String()
-        userParts = My.User.Name.Split("\"c)
         If UsernameInput.TextLength > 0 And PasswordInput.TextLength > 0 Then
 
             Dim startInfo As New ProcessStartInfo()
@@ -385,9 +380,7 @@ To show that you have read this message and understand how to behave when using 
         If test = DialogResult.Yes Then
             ToolStripStatusLabel1.Text = "Accepted Agreement..."
 
-            Dim Keyboard = My.Computer.Keyboard
-
-            If Keyboard.CtrlKeyDown Then
+            If My.Computer.Keyboard.CtrlKeyDown Then
                 Call WriteXMLFile()
             Else
                 DetectAV()
@@ -409,7 +402,7 @@ To show that you have read this message and understand how to behave when using 
         Dim AntiVirusSearcher As New ManagementObjectSearcher(NamespacePath, ClassName)
         Dim AntivirusObject As ManagementObject
 
-        Dim ProductState, ProductExe As String
+        Dim ProductState As String
 
         For Each AntivirusObject In AntiVirusSearcher.Get
             ProductState = Hex(AntivirusObject.Properties("ProductState").Value.ToString)
@@ -447,8 +440,6 @@ To show that you have read this message and understand how to behave when using 
 
         'Updating GUI
         Dim startInfo As New ProcessStartInfo()
-        'Creates the WSH object
-        Dim objWSHShell = CreateObject("wscript.shell")
         startInfo.FileName = "C:\WINDOWS\system32\cmd"
 
         ToolStripStatusLabel1.Text = "Checking Network..."
@@ -600,8 +591,6 @@ To show that you have read this message and understand how to behave when using 
 
             Dim printerName As String = "P2150FollowU" ' Replace with the name of the printer you want to check
             Dim installedPrinters As List(Of String) = GetInstalledPrinters()
-            For Each installedPrinter As String In installedPrinters
-            Next
 
             If installedPrinters.Contains(printerName) Then
             Else
@@ -644,8 +633,6 @@ To show that you have read this message and understand how to behave when using 
     Private Function WirelessConnect() As Integer
         Dim startInfo As New ProcessStartInfo()
         startInfo.FileName = "C:\WINDOWS\system32\cmd"
-        Dim userParts As String()
-        userParts = My.User.Name.Split("\"c)
         Button1.Enabled = False
         If My.Computer.Network.IsAvailable = True Then
             If My.Computer.Network.Ping(My.Settings.PingAddress) Then
@@ -1008,10 +995,8 @@ To show that you have read this message and understand how to behave when using 
 
 
         ToolStripStatusLabel1.Text = "Setting Default Printer"
-        Dim printerAlias As String = "P2150FollowU" ' Change to your preferred alias
-
         ' Set the printer as the default printer
-        Dim printerName As String = printerAlias
+        Dim printerName As String = "P2150FollowU"
         Try
             Dim query As String = String.Format("SELECT * FROM Win32_Printer WHERE Name = '{0}'", printerName.Replace("\", "\\"))
             Dim searcher As New ManagementObjectSearcher(query)
@@ -1038,10 +1023,8 @@ To show that you have read this message and understand how to behave when using 
     End Sub
     Private Sub OfficeInstaller()
 
-        Dim objWord
-        objWord = CreateObject("InternetExplorer.Application")
-        Dim objWSHShell
-        objWSHShell = CreateObject("wscript.shell")
+        Dim objIE
+        objIE = CreateObject("InternetExplorer.Application")
         Dim installAnswer As DialogResult = MessageBox.Show("OFFICE IS NOT INSTALLED! would you like to install it?", "Office Installer...", MessageBoxButtons.YesNo)
         If installAnswer = DialogResult.Yes Then
             Me.WindowState = FormWindowState.Minimized
@@ -1054,7 +1037,7 @@ To show that you have read this message and understand how to behave when using 
         Else
             Me.WindowState = FormWindowState.Normal
         End If
-        objWord.Quit()
+        objIE.Quit()
     End Sub
 
     Private Sub PaperCut()
@@ -1271,10 +1254,6 @@ To show that you have read this message and understand how to behave when using 
         Process.Start(psi).WaitForExit()
     End Sub
     Private Sub CheckReadCloud()
-        Dim FSO As IWshRuntimeLibrary.FileSystemObject
-        FSO = New FileSystemObject
-
-
         ToolStripStatusLabel1.Text = "Checking Readcloud"
         Refresh()
         If (My.Computer.FileSystem.FileExists("C:\Program Files (x86)\ReadCloud\ReadCloud.exe")) Then
