@@ -589,7 +589,7 @@ To show that you have read this message and understand how to behave when using 
 
             End If
 
-            Dim printerName As String = "P2150FollowU" ' Replace with the name of the printer you want to check
+            Dim printerName As String = "P2150FollowU"
             Dim installedPrinters As List(Of String) = GetInstalledPrinters()
 
             If installedPrinters.Contains(printerName) Then
@@ -775,7 +775,7 @@ To show that you have read this message and understand how to behave when using 
         Dim osversion As Version = Environment.OSVersion.Version
 
         Dim installerPath As String = IO.Path.Combine(FileLocation, "files", "DisplayLink11.4.exe")
-        Dim arguments As String = "/passive" ' Add appropriate arguments for silent installation
+        Dim arguments As String = "/passive"
 
         ' Check Windows version and install software accordingly
         Dim installAnswer As DialogResult = MessageBox.Show("Please install Projector Software?", "Projector Installation...", MessageBoxButtons.YesNo)
@@ -954,7 +954,7 @@ To show that you have read this message and understand how to behave when using 
     Private Sub Printer()
         ' The printer share name to add.
         ' MUST be in the form "\\computername\printershare"
-        Dim printerName As String = "\\print.site.example\P2150FollowU" ' Change to your network share
+        Dim printerName As String = "\\print.site.example\P2150FollowU"
 
         Try
 
@@ -1224,11 +1224,9 @@ To show that you have read this message and understand how to behave when using 
         Dim arguments As String = String.Format("/i ""{0}"" /passive /norestart", fullPath)
 
         Try
-            Dim msexec As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.System), "msiexec.exe")
+            Dim msiexecPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.System), "msiexec.exe")
 
-            ' Call InstallSoftware method with correct parameters
-
-            Call InstallSoftware(msexec, arguments)
+            Call InstallSoftware(msiexecPath, arguments)
 
             ToolStripStatusLabel1.Text = "Installation Finish Naplan..."
 
@@ -1274,11 +1272,10 @@ To show that you have read this message and understand how to behave when using 
         Dim arguments As String = String.Format("/i ""{0}"" /passive /norestart", fullPath)
 
         Try
-            Dim msexec As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.System), "msiexec.exe")
+            Dim msiexecPath As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.System), "msiexec.exe")
             ToolStripStatusLabel1.Text = "Installing ReadCloud..."
             Refresh()
-            ' Call InstallSoftware method with correct parameters
-            Call InstallSoftware(msexec, arguments)
+            Call InstallSoftware(msiexecPath, arguments)
 
             ToolStripStatusLabel1.Text = "Installation Finish ReadCloud..."
             Refresh()
@@ -1451,7 +1448,7 @@ To show that you have read this message and understand how to behave when using 
             Dim startInfo As New ProcessStartInfo()
             startInfo.FileName = "cmd.exe"
             ' An installer product's /I switch (install or repair) becomes /X (remove)
-            startInfo.Arguments = "/C " & Replace(uninstallString, "/I{", "/X{", Compare:=CompareMethod.Text) & " /quiet" ' Add the silent command here
+            startInfo.Arguments = "/C " & Replace(uninstallString, "/I{", "/X{", Compare:=CompareMethod.Text) & " /quiet"
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
         Catch ex As Exception
