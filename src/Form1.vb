@@ -26,10 +26,10 @@ Public Class Form1
     Private objWSHShell = CreateObject("WScript.Shell")
     Private Username = objWSHShell.expandEnvironmentStrings("%USERNAME%")
     Private bInstalled As Boolean
-    Public Answer
+    Public AntiVirus
 
     Public FirstRun
-    Dim Regional = "SOC"
+    Dim Domain = "SOC"
     Dim Sitecode = "2150"
     Dim Year_Level = ""
 
@@ -358,7 +358,7 @@ Public Class Form1
 
     End Sub
     Private Sub AUPolicy()
-        Dim test As DialogResult = MessageBox.Show("Warning
+        Dim agreement As DialogResult = MessageBox.Show("Warning
 
 The Department of Education And Training's computer network and Information, Communication and Technology (ICT) facilities are available only for approved users for approved purposes. Different users are allowed different types of access.
 
@@ -377,7 +377,7 @@ Your use of the network, including your use of the Internet and email is monitor
 If you need more information about acceptable use of the Department's ICT Network and facilities, contact your Teacher, Principal, Manager or Director.
 
 To show that you have read this message and understand how to behave when using the Department's network, please click the 'YES' button below.  If you do not agree, do not proceed further.", "You are now connecting to the DET Enterprise Network.", MessageBoxButtons.YesNo)
-        If test = DialogResult.Yes Then
+        If agreement = DialogResult.Yes Then
             ToolStripStatusLabel1.Text = "Accepted Agreement..."
 
             If My.Computer.Keyboard.CtrlKeyDown Then
@@ -397,9 +397,9 @@ To show that you have read this message and understand how to behave when using 
 
     Private Sub DetectAV()
         Dim NamespacePath As String = "root\SecurityCenter2"
-        Dim ClassName As String = "SELECT * FROM AntivirusProduct"
+        Dim Query As String = "SELECT * FROM AntivirusProduct"
 
-        Dim AntiVirusSearcher As New ManagementObjectSearcher(NamespacePath, ClassName)
+        Dim AntiVirusSearcher As New ManagementObjectSearcher(NamespacePath, Query)
         Dim AntivirusObject As ManagementObject
 
         Dim ProductState As String
@@ -408,14 +408,14 @@ To show that you have read this message and understand how to behave when using 
             ProductState = Hex(AntivirusObject.Properties("ProductState").Value.ToString)
 
             If Mid(ProductState, 2, 2) = "10" Or Mid(ProductState, 2, 2) = "11" Then
-                Answer = AntivirusObject.Properties("displayName").Value.ToString
+                AntiVirus = AntivirusObject.Properties("displayName").Value.ToString
 
             ElseIf Mid(ProductState, 2, 2) = "00" Or Mid(ProductState, 2, 2) = "01" Then
 
 
             End If
         Next
-        If Answer = "" Then
+        If AntiVirus = "" Then
             MessageBox.Show("No Anti-virus found, You are required to have an Anti-Virus software installed.")
         Else
             Call WriteXMLFile()
@@ -427,7 +427,7 @@ To show that you have read this message and understand how to behave when using 
 
         newText = My.Computer.FileSystem.ReadAllText("C:\ProgramData\Connect\EAPHostUserCredentials.xml") _
         .Replace("|UsernameInput|", UsernameInput.Text) _
-        .Replace("|PasswordInput|", PasswordInput.Text).Replace("|Domain|", Regional)
+        .Replace("|PasswordInput|", PasswordInput.Text).Replace("|Domain|", Domain)
 
         'Save modified input file to output
         My.Computer.FileSystem.WriteAllText("C:\ProgramData\Connect\HostUserCredentials.xml", newText, False)
@@ -448,7 +448,7 @@ To show that you have read this message and understand how to behave when using 
         If WirelessConnect() = 0 Then
 
             ToolStripStatusLabel1.Text = "Network Connected..."
-            EnableNetwork()
+            RemovePrinterSettings()
             RemovePrinter()
 
             startInfo.Arguments = "/c cmdkey /delete:proxy1.site.example"
@@ -482,9 +482,9 @@ To show that you have read this message and understand how to behave when using 
             startInfo.Arguments = "/c net use O: \\files2.site.example\Data\Student " & CmdQuote(PasswordInput.Text) & " /USER:" & CmdQuote("SOC\" & UsernameInput.Text)
             startInfo.WindowStyle = ProcessWindowStyle.Hidden
             Process.Start(startInfo).WaitForExit()
-            Dim test = objFSO.FolderExists("\\files2.site.example\Data\Staff\_ICT_Dbs")
+            Dim isStaff = objFSO.FolderExists("\\files2.site.example\Data\Staff\_ICT_Dbs")
 
-            If test Then
+            If isStaff Then
                 ToolStripStatusLabel1.Text = "Adding Staff Drives..."
                 startInfo.Arguments = "/c net use H: " & CmdQuote("\\files1.site.example\" & UsernameInput.Text & "$\My Documents") & " " & CmdQuote(PasswordInput.Text) & " /USER:" & CmdQuote("SOC\" & UsernameInput.Text)
                 startInfo.WindowStyle = ProcessWindowStyle.Hidden
@@ -600,7 +600,7 @@ To show that you have read this message and understand how to behave when using 
             Call RemoveYDrive()
 
             ToolStripStatusLabel1.Text = "Checking VLC Player"
-            InstallVLCPlayer()
+            CheckVLCPlayer()
 
             Call Printer()
 
@@ -731,7 +731,7 @@ To show that you have read this message and understand how to behave when using 
             End If
         End If
     End Function
-    Private Sub EnableNetwork()
+    Private Sub RemovePrinterSettings()
         ToolStripStatusLabel1.Text = "Removing Printer Settings..."
         Refresh()
         Dim psi As New ProcessStartInfo
@@ -915,7 +915,7 @@ To show that you have read this message and understand how to behave when using 
                                 cmdIns.Parameters.AddWithValue("@IP_Address", CStr(ipadd))
                                 cmdIns.Parameters.AddWithValue("@Username", logUsername)
                                 cmdIns.Parameters.AddWithValue("@Year_Level", yearLevel)
-                                cmdIns.Parameters.AddWithValue("@AntiVirus", CStr(Answer))
+                                cmdIns.Parameters.AddWithValue("@AntiVirus", CStr(AntiVirus))
                                 cmdIns.Parameters.AddWithValue("@Operating_System", CStr(Computer_OS))
                                 cmdIns.Parameters.AddWithValue("@OSBit", CStr(osBit))
                                 cmdIns.Parameters.AddWithValue("@Run_Date", runDate.ToString("yyyy-MM-dd"))
@@ -1053,66 +1053,64 @@ To show that you have read this message and understand how to behave when using 
     Private Sub RenameNetwork()
         On Error Resume Next
 
-        Dim Namespace1
-        Dim drive, drive1, drive2, drive3, drive4, drive5 As IO.DriveInfo
-
-        Dim startInfo As New ProcessStartInfo()
+        Dim objShell
+        Dim driveH, driveN, driveO, driveT, driveY, driveZ As IO.DriveInfo
 
         'Creates the Shell object
-        Namespace1 = CreateObject("Shell.Application")
-        drive = New IO.DriveInfo("H")
-        drive1 = New IO.DriveInfo("N")
-        drive2 = New IO.DriveInfo("O")
-        drive3 = New IO.DriveInfo("T")
-        drive4 = New IO.DriveInfo("Y")
-        drive5 = New IO.DriveInfo("Z")
-        Dim drive8 As IO.DriveInfo
-        Dim drive10 As IO.DriveInfo
-        drive8 = New IO.DriveInfo("S")
-        drive10 = New IO.DriveInfo("Q")
+        objShell = CreateObject("Shell.Application")
+        driveH = New IO.DriveInfo("H")
+        driveN = New IO.DriveInfo("N")
+        driveO = New IO.DriveInfo("O")
+        driveT = New IO.DriveInfo("T")
+        driveY = New IO.DriveInfo("Y")
+        driveZ = New IO.DriveInfo("Z")
+        Dim driveS As IO.DriveInfo
+        Dim driveQ As IO.DriveInfo
+        driveS = New IO.DriveInfo("S")
+        driveQ = New IO.DriveInfo("Q")
 
         'Sets the share name
-        If drive.IsReady Then
+        If driveH.IsReady Then
 
-            Namespace1.NameSpace("H:").Self.Name = "My Home Drive"
-
-        End If
-
-        If drive1.IsReady Then
-            Namespace1.namespace("N:").Self.Name = "Newsletter"
+            objShell.NameSpace("H:").Self.Name = "My Home Drive"
 
         End If
 
-
-        If drive2.IsReady Then
-            Namespace1.NameSpace("O:").Self.Name = "Student Drive"
+        If driveN.IsReady Then
+            objShell.NameSpace("N:").Self.Name = "Newsletter"
 
         End If
 
 
-        If drive3.IsReady Then
-            Namespace1.NameSpace("T:").Self.Name = "TextBooks"
-
-        End If
-
-        If drive4.IsReady Then
-            Namespace1.NameSpace("Y:").Self.Name = "PaperCut"
-
-        End If
-
-        If drive5.IsReady Then
-            Namespace1.NameSpace("Z:").Self.Name = "Self Repair"
+        If driveO.IsReady Then
+            objShell.NameSpace("O:").Self.Name = "Student Drive"
 
         End If
 
 
-        If drive8.IsReady Then
-            Namespace1.NameSpace("S:").Self.Name = "Staff Drive"
+        If driveT.IsReady Then
+            objShell.NameSpace("T:").Self.Name = "TextBooks"
 
         End If
 
-        If drive10.IsReady Then
-            Namespace1.NameSpace("Q:").Self.Name = "Apps"
+        If driveY.IsReady Then
+            objShell.NameSpace("Y:").Self.Name = "PaperCut"
+
+        End If
+
+        If driveZ.IsReady Then
+            objShell.NameSpace("Z:").Self.Name = "Self Repair"
+
+        End If
+
+
+        If driveS.IsReady Then
+            objShell.NameSpace("S:").Self.Name = "Staff Drive"
+
+        End If
+
+        If driveQ.IsReady Then
+            objShell.NameSpace("Q:").Self.Name = "Apps"
 
         End If
 
@@ -1197,12 +1195,12 @@ To show that you have read this message and understand how to behave when using 
             If (My.Computer.FileSystem.FileExists("C:\Program Files (x86)\NAP Locked down browser\NAP Locked down browser.exe")) Then
 
 
-                Dim ver2 As String = Nothing
-                ver2 = FSO.GetFileVersion("\\apps2.site.example\Apps\Install\Naplan\CurrentVersion\NAP Locked down browser.exe")
+                Dim currentVersion As String = Nothing
+                currentVersion = FSO.GetFileVersion("\\apps2.site.example\Apps\Install\Naplan\CurrentVersion\NAP Locked down browser.exe")
 
-                Dim ver As String = Nothing
-                ver = FSO.GetFileVersion("C:\Program Files (x86)\NAP Locked down browser\NAP Locked down browser.exe")
-                If ver = ver2 Then
+                Dim installedVersion As String = Nothing
+                installedVersion = FSO.GetFileVersion("C:\Program Files (x86)\NAP Locked down browser\NAP Locked down browser.exe")
+                If installedVersion = currentVersion Then
                     ToolStripStatusLabel1.Text = "No Naplan Update Needed..."
 
                 Else
@@ -1288,9 +1286,9 @@ To show that you have read this message and understand how to behave when using 
 
     End Sub
 
-#Region "Install VLC Media Player"
-    ' Function to install VLC Media Player
-    Public Sub InstallVLCPlayer()
+#Region "Check VLC Media Player"
+    ' Tells the user when VLC Media Player is not installed
+    Public Sub CheckVLCPlayer()
         If Not IsVLCInstalled() Then
             MsgBox("VLC Not Installed")
         End If
