@@ -848,7 +848,7 @@ To show that you have read this message and understand how to behave when using 
         Dim conn As System.Data.SqlClient.SqlConnection
         conn = New SqlClient.SqlConnection("server=apps2.site.example\SQLAPPS;uid=pub;pwd=<password>;database=LogData")
 
-        Dim runYear = DateTime.Now.ToString("yyyy")
+        Dim runYear = runDate.ToString("yyyy")
 
         Dim cmdIns As New System.Data.SqlClient.SqlCommand
 
