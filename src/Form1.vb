@@ -1473,6 +1473,8 @@ To show that you have read this message and understand how to behave when using 
                     Next
                 End If
             End Using
+            ' The native key is searched first; a name found there is not looked up again under WOW6432Node
+            If uninstallString IsNot Nothing Then Exit For
         Next
         Return uninstallString
     End Function
